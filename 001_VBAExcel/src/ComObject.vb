@@ -137,7 +137,9 @@ Public MustInherit Class ComObject
             End Try
         End If
 
-        ' Returns the RCW reference count that remains after this release.
+        ' Returns the RCW reference count that remains after this release; an object that is no
+        ' COM object has no RCW to release.
+        If Not System.Runtime.InteropServices.Marshal.IsComObject(reference) Then Return 0
         Return System.Runtime.InteropServices.Marshal.ReleaseComObject(reference)
     End Function
 #End Region

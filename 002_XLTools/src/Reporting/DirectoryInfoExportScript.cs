@@ -8,7 +8,6 @@ using VBA.Excel;
 using XL.Tools.Data;
 using XL.Tools.IO;
 using XL.Tools.Scripts;
-using XL.Tools.UserInterface;
 
 namespace XL.Tools.Reporting
 {
