@@ -345,6 +345,7 @@ namespace XL.Tools.Forms
             // 
             // myOkayButton
             // 
+            this.myOkayButton.Enabled = false;
             this.myOkayButton.Location = new System.Drawing.Point(323, 228);
             this.myOkayButton.Name = "myOkayButton";
             this.myOkayButton.Size = new System.Drawing.Size(75, 23);
@@ -544,7 +545,8 @@ namespace XL.Tools.Forms
         private void Process_RadioButtonClick(Object sender, EventArgs e)
           {
             RadioButton button = (RadioButton)sender;
-            button.Checked     = button.Checked == false ? true : false;
+            // Mono's RadioButton toggles itself on a click even with AutoCheck off.
+            if (Type.GetType("Mono.Runtime") == null) { button.Checked = button.Checked == false ? true : false; }
           }
 
         /// <summary>

@@ -896,7 +896,11 @@ namespace XL.Tools.Forms
         private void RadioButton_Click(object sender, System.EventArgs e)
         {
             RadioButton radioButton = (RadioButton)sender;
-            radioButton.Checked = !radioButton.Checked;
+            // Mono's RadioButton toggles itself on a click even with AutoCheck off.
+            if (Type.GetType("Mono.Runtime") == null)
+            {
+                radioButton.Checked = !radioButton.Checked;
+            }
             if (radioButton == myAllowPartialMatch && !myAllowPartialMatch.Checked)
             {
                 myMatchStartOfText.Checked = false;

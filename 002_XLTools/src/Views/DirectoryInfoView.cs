@@ -335,8 +335,8 @@ namespace XL.Tools.Views {
                 }
             }
 
-            // "C:\Some\Folder\Name\FileName.ext" -> "C:\Some\Folder\Name"
-            internal static String GenerateGroupKey1(String text) => text.Substring(0, text.LastIndexOf(@"\"));
+            // "C:\Some\Folder\Name\FileName.ext" -> "C:\Some\Folder\Name", cut at this platform's separator
+            internal static String GenerateGroupKey1(String text) => text.Substring(0, text.LastIndexOf(Path.DirectorySeparatorChar));
             // "Alpha.Epsilon.exe" -> "0" || "1" || ... || "9" || Uppercase Alpha
             internal static String GenerateGroupKey2(String text) {
 
