@@ -49,7 +49,7 @@ namespace Excel
 
         public double InchesToPoints(double Inches) { return Inches * 72; }
 
-        public void Quit() { Workbooks.Close(); }
+        public virtual void Quit() { Workbooks.Close(); }
     }
 
     public class ApplicationClass : Application { }
