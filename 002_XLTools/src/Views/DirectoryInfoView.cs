@@ -128,7 +128,7 @@ namespace XL.Tools.Views {
         }
 
         private void Process_ListViewColumnClick(Object sender, ColumnClickEventArgs e) {
-            this.myWorkMateView.ListView.SuspendLayout();
+            this.myWorkMateView.ListView.BeginUpdate();
             // Selection and focus are cleared so that sorting does not leave the highlight on a
             // moved row.
             this.myWorkMateView.ListView.SelectedItems.Clear();
@@ -141,7 +141,7 @@ namespace XL.Tools.Views {
             // groups first.
             this.myGroupSorter.Sort(e.Column);
             this.myItemSorter.Sort(e.Column);
-            this.myWorkMateView.ListView.ResumeLayout();
+            this.myWorkMateView.ListView.EndUpdate();
         }
 
         /// <summary>
