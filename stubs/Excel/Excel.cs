@@ -313,7 +313,7 @@ namespace Excel
         {
             get
             {
-                int formulas = All().Count(k => { object v; return mySheet.Values.TryGetValue(k, out v) && v is string && ((string)v).StartsWith("="); });
+                int formulas = Stored().Count(k => mySheet.Values[k] is string text && text.StartsWith("="));
                 if (formulas == 0) return false;
                 if (formulas == (Bottom - Top + 1) * (Right - Left + 1)) return true;
                 return DBNull.Value;
