@@ -63,13 +63,13 @@ namespace XL.Tools
         {
             Exception exception  = unhandled as Exception;
             string message = (exception != null) ? exception.Message :
-                exception.ToString();
+                unhandled.ToString();
             string caption = Application.ProductName + " - " + source;
             string text =
                 "An unexpected error occurred during program execution. " +
                 "The application will terminate.\n\n";
             string text2 = text +
-                "[" + exception.GetType().FullName + "]  " + message +
+                "[" + unhandled.GetType().FullName + "]  " + message +
                 "";
 
             MessageBox.Show(

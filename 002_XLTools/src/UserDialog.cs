@@ -27,6 +27,7 @@ namespace XL.Tools
                 new AssemblyPathDialog(configuration);
 
             DialogResult result = dialog.ShowDialog();
+            dialog.Dispose();
 
             if (result != DialogResult.OK)
                 return null;
@@ -57,6 +58,7 @@ namespace XL.Tools
                 new DirectoryPathDialog(configuration);
 
             DialogResult result = dialog.ShowDialog();
+            dialog.Dispose();
 
             if (result != DialogResult.OK)
                 return null;

@@ -51,6 +51,12 @@ namespace XL.Tools.Tests
             Assert.Equal(new[] { "Shape.Count" }, Names(Probe(BindingFlags.DeclaredOnly | BindingFlags.Static | BindingFlags.Public, MemberTypes.Field | MemberTypes.NestedType)));
             Assert.DoesNotContain(Names(Probe(Declared, MemberTypes.All & ~MemberTypes.NestedType)), n => n.StartsWith("Shape+Corner"));
             Assert.Equal(new[] { "Elsewhere.Here()" }, Names(Probe(Declared, MemberTypes.Method, "xl.tools.tests.other")));
+            using (AssemblyProbe probe = new AssemblyProbe(ThisAssembly))
+            {
+                probe.NamespaceFilters.Add("XL.Tools.Tests.Other");
+                probe.NamespaceFilters = probe.NamespaceFilters;
+                Assert.Equal(new[] { "Elsewhere" }, probe.GetTypes().Select(t => t.Name));
+            }
         }
 
         [Fact]
@@ -80,6 +86,13 @@ namespace XL.Tools.Tests
             Assert.Equal(new[] { "Func<Int32>", "String", "EventHandler", "Int32" },
                 new[] { "Make(Int32 sides, String name)", "Item[Int32 index]", "Changed", "Count" }.Select(n => members[n].ReturnTypeName));
             Assert.Equal("XL.Tools.Tests.Sample.Shape.Sides", members["Sides"].FullName);
+
+            Dictionary<string, MemberInfoProbe> edge = Probe(Declared | BindingFlags.NonPublic, MemberTypes.All, "XL.Tools.Tests.Edge").ToDictionary(m => m.ClassName + "." + m.Name);
+            Assert.Equal(new[] { "Protected Internal" }, new[] { "Shelf.ctor(Int32 size)", "Shelf.Size", "Shelf.Label", "Shelf.Moved", "Shelf.Tidy()" }.Select(n => edge[n].Visibility).Distinct());
+            Assert.Equal("List<Int32>[]", edge["Shelf.Rows"].ReturnTypeName);
+            Assert.Contains("Shelf.Fill(List<String>& names)", edge.Keys);
+            Assert.Equal("Walker<T>", edge["Box<T>.Walk()"].ReturnTypeName);
+            Assert.Contains("Walker<T>.Next()", edge.Keys);
         }
     }
 }

@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 
 // Types that the assembly probe tests read back from this test assembly.
 namespace XL.Tools.Tests.Sample
@@ -22,4 +23,24 @@ namespace XL.Tools.Tests.Sample
 namespace XL.Tools.Tests.Other
 {
     public class Elsewhere { public void Here() { } }
+}
+
+namespace XL.Tools.Tests.Edge
+{
+    public class Shelf
+    {
+        protected internal Shelf(int size) { }
+        protected internal int Size;
+        protected internal string Label { get; set; }
+        protected internal event EventHandler Moved;
+        protected internal void Tidy() { }
+        public List<int>[] Rows;
+        public void Fill(ref List<string> names) { }
+    }
+
+    public class Box<T>
+    {
+        public struct Walker { public void Next() { } }
+        public Walker Walk() { return new Walker(); }
+    }
 }

@@ -90,6 +90,8 @@ namespace XL.Tools.Tests
             Click(1);
             Assert.Equal(new[] { ".cs", ".txt" }, Groups());
             Assert.Equal(new[] { "a.cs", "9.txt", "b.txt", "c.txt" }, Items());
+            Click(1);
+            Assert.Equal(new[] { "c.txt", "b.txt", "9.txt", "a.cs" }, Items());
         }
 
         [Fact]

@@ -33,6 +33,7 @@ namespace XL.Tools.Controls {
             // Dictionary.Add throws if the same GroupBox is registered twice.
             this.myControls.Add(groupBox, xCoordinate);   // keep a reference
             groupBox.MouseMove += this.GroupBox_MouseMove;   // wire up handler
+            groupBox.MouseLeave += (sender, e) => this.myInTheBox = false;   // left straight from the strip
         }
 
         private void GroupBox_MouseMove(Object sender, MouseEventArgs e) {

@@ -531,6 +531,7 @@ namespace XL.Tools.Forms
             DialogResult result         = dialog.ShowDialog();
 
             if (result == DialogResult.OK)   { this.myAssemblyPathTextBox.Text = dialog.FileName;  }
+            dialog.Dispose();
 
             // Focus moves to OK whether or not a file was picked, so Enter can accept the dialog.
             this.myOkayButton.Focus();

@@ -885,6 +885,7 @@ namespace XL.Tools.Forms
             {
                 myDirectoryPathTextBox.Text = folderBrowserDialog.SelectedPath;
             }
+            folderBrowserDialog.Dispose();
         }
 
         /// <summary>

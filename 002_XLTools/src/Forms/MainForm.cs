@@ -208,14 +208,15 @@ namespace XL.Tools.Forms
                 // position, width, and height) need to be 
                 // captured to permit the maximized form to be 
                 // subsequently restored with the same dimensions.
-                if (WindowState == FormWindowState.Maximized)
+                // A minimized window is saved the same way, and comes back in its normal state.
+                if (WindowState != FormWindowState.Normal)
                 {
                     viewState.Location = new Point(
                         RestoreBounds.X,
                         RestoreBounds.Y);
                     viewState.Height = RestoreBounds.Height;
                     viewState.Width = RestoreBounds.Width;
-                    viewState.WindowState = WindowState;
+                    viewState.WindowState = WindowState == FormWindowState.Minimized ? FormWindowState.Normal : WindowState;
                 }
                 else
                 {

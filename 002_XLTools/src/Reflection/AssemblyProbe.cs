@@ -86,12 +86,11 @@ namespace XL.Tools.Reflection
             set
             {
                 // The existing list is refilled instead of replaced, so any reference a caller
-                // holds stays current. Null clears all filters.
+                // holds stays current. Null clears all filters. The new entries are copied before
+                // the clear, so assigning the list back to itself keeps them.
+                string[] filters = (value != null) ? value.ToArray() : new string[0];
                 myNamespaceFilters.Clear();
-                if (value != null)
-                {
-                    myNamespaceFilters.AddRange(value.ToArray());
-                }
+                myNamespaceFilters.AddRange(filters);
             }
         }
 

@@ -72,6 +72,9 @@ namespace XL.Tools.Reflection {
                 } else {
                     return "Protected Internal";
                 }
+            } else if (member.IsFamilyOrAssembly) {
+                // Protected internal sets only IsFamilyOrAssembly.
+                return "Protected Internal";
             } else if (member.IsAssembly) {
                 return "Internal";
             } else {

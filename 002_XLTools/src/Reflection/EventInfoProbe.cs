@@ -52,6 +52,8 @@ namespace XL.Tools.Reflection
 				return accessor.IsAssembly ? "Private Internal" : "Private";
 			else if (accessor.IsFamily)
 				return accessor.IsAssembly ? "Protected Internal" : "Protected";
+			else if (accessor.IsFamilyOrAssembly)
+				return "Protected Internal";
 			else if (accessor.IsAssembly)
 				return "Internal";
 			else

@@ -47,9 +47,10 @@ namespace XL.Tools.Reflection {
         }
 
         /// <summary>
-        /// Generic types print as "Name&lt;Arg1, Arg2&gt;" using short names recursively; other
-        /// types print the last dot-separated part of FullName, so a type nested in "N.Outer+Inner"
-        /// keeps "Outer+Inner".
+        /// Generic types print as "Name&lt;Arg1, Arg2&gt;" using short names recursively, and
+        /// arrays and by-ref types their element type's name with the suffix; other types print
+        /// the last dot-separated part of FullName, so a type nested in "N.Outer+Inner" keeps
+        /// "Outer+Inner".
         /// </summary>
         internal static String GetFormattedNameForType(Type type) {
             if (type.IsGenericType) {
@@ -73,11 +74,21 @@ namespace XL.Tools.Reflection {
                 }
 
                 // Generic definition names carry an arity suffix, e.g. "Dictionary`2" becomes
-                // "Dictionary" before the brackets are added.
+                // "Dictionary" before the brackets are added. A type nested in a generic class,
+                // such as "Enumerator", has no suffix of its own.
                 int injectIndex = baseName.IndexOf('`');              
-                baseName = baseName.Remove(injectIndex);
+                if (injectIndex >= 0) {
+                    baseName = baseName.Remove(injectIndex);
+                }
 
                 return baseName + "<" + String.Join(", ", parameterNames.ToArray()) + ">";
+
+            } else if (type.HasElementType) {
+
+                // Arrays, by-ref and pointer types print their element type and their own suffix,
+                // e.g. "List<Int32>[]", since FullName would hold assembly-qualified arguments.
+                Type elementType = type.GetElementType();
+                return GetFormattedNameForType(elementType) + type.Name.Substring(elementType.Name.Length);
 
             } else {
 

@@ -68,8 +68,8 @@ namespace XL.Tools.Reflection
         }
 
         /// <summary>
-        /// Checks run in order public, private, family, so the first flag that is set decides the
-        /// base word.
+        /// Checks run in order public, private, family, family-or-assembly, so the first flag that
+        /// is set decides the base word.
         /// </summary>
         private string GetMemberVisibility(MethodInfo member)
         {
@@ -86,6 +86,12 @@ namespace XL.Tools.Reflection
             if (member.IsFamily)
             {
                 return (member.IsAssembly) ? "Protected Internal" : "Protected";
+            }
+
+            // A protected internal method sets only IsFamilyOrAssembly.
+            if (member.IsFamilyOrAssembly)
+            {
+                return "Protected Internal";
             }
 
             // Neither public, private, family nor assembly leaves the visibility empty rather than

@@ -84,8 +84,8 @@ namespace XL.Tools.Reflection {
                 return String.Empty;
             }
 
-            // IsAssembly is checked inside each branch so combined access levels get their own
-            // label; an accessor matching none of the checks gets an empty string.
+            // Protected internal is the IsFamilyOrAssembly branch; an accessor matching none of
+            // the checks gets an empty string.
             if (accessor.IsPublic) {
                 if (!accessor.IsAssembly) {
                     return "Public";
@@ -104,6 +104,9 @@ namespace XL.Tools.Reflection {
                 } else {
                     return "Protected Internal";
                 }
+            } else if (accessor.IsFamilyOrAssembly) {
+                // Protected internal sets only IsFamilyOrAssembly.
+                return "Protected Internal";
             } else if (accessor.IsAssembly) {
                 return "Internal";
             } else {

@@ -73,14 +73,14 @@ namespace XL.Tools.Reporting {
                 ///-------------- Data --------------
                 block = CreateDataBlockWithGrouping(results);
                 address = ComputeExcelAddress(startColumn, startRow, block);
-                ws.Range[address].Value = block;
+                // An empty block would give an inverted address that reaches back over the header.
+                if (block.GetLength(0) > 0) { ws.Range[address].Value = block; }
                 startRow += block.GetLength(0);
 
                 ///-------------- Footer --------------
                 address = startColumn + (startRow + 1).ToString();
-                // The "#,###" format renders a count of 0 as an empty string, so an empty result
-                // reads "Member Count: ".
-                ws.Range[address].Value = "Member Count: " + results.Count.ToString("#,###");
+                // The "#,##0" format renders a count of 0 as 0.
+                ws.Range[address].Value = "Member Count: " + results.Count.ToString("#,##0");
                 address = startColumn + (startRow + 2).ToString();
                 ws.Range[address].Value = "Assembly Path: " + assemblyPath;
 

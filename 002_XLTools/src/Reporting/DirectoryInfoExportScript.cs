@@ -114,14 +114,16 @@ namespace XL.Tools.Reporting
 				
 				block = CreateDataBlockWithGrouping(files, path);
 				address = ComputeExcelAddress(column, row, block);
-				worksheet.Range[address].Value = block;
+				// An empty block would give an inverted address that reaches back over the header.
+				if (block.GetLength(0) > 0)
+					worksheet.Range[address].Value = block;
 				row += block.GetLength(0);
 				
 				// Repeating the file count at the bottom is just for our own verification
 				
 				address = column + (row + 1).ToString();
-				// With the "#,###" format a zero count shows as an empty number.
-				worksheet.Range[address].Value = "File Count: " + files.Count.ToString("#,###");
+				// The "#,##0" format shows a zero count as 0.
+				worksheet.Range[address].Value = "File Count: " + files.Count.ToString("#,##0");
 				
 				// Display the search path for future reference
 				

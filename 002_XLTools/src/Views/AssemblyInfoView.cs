@@ -93,9 +93,8 @@ namespace XL.Tools.Views
 		public void ScriptCompleted(List<MemberInfoProbe> results)
 		{
 			mySupervisor.ScriptCompleted(this);
-			// The "#,###" format gives an empty string for zero, so an empty result shows no
-			// number.
-			mySupervisor.StatusLabel.Text = "Total Members: " + results.Count.ToString("#,###");
+			// The "#,##0" format gives 0 for an empty result.
+			mySupervisor.StatusLabel.Text = "Total Members: " + results.Count.ToString("#,##0");
 			ListView view = mySupervisor.ListView;
 
 			view.SuspendLayout();

@@ -75,8 +75,8 @@ namespace XL.Tools.Views {
 
         public void ScriptCompleted(List<FileInfo> results) {
             this.myWorkMateView.ScriptCompleted(this);
-            // "#,###" prints an empty string for zero, so an empty result reads "Total Files: ".
-            this.myWorkMateView.StatusLabel.Text = "Total Files: " + results.Count.ToString("#,###");
+            // "#,##0" prints 0 for an empty result.
+            this.myWorkMateView.StatusLabel.Text = "Total Files: " + results.Count.ToString("#,##0");
             this.myWorkMateView.StatusStrip.Refresh();
             ListView view = this.myWorkMateView.ListView;
 
@@ -370,7 +370,8 @@ namespace XL.Tools.Views {
         }
 
         /// <summary>
-        /// Orders items by the clicked column, breaking ties by file name and then full path.
+        /// Orders items by the clicked column, breaking ties by file name and then full path, in
+        /// the order that clicks on the same column toggle.
         /// </summary>
         internal class ItemSorter : IComparer {
 
@@ -463,7 +464,8 @@ namespace XL.Tools.Views {
                     }
                 }
 
-                return compareTo;
+                // A second click on the same column reverses the items as well as the groups.
+                return (mySortOrder == SortOrder.Ascending ? compareTo : -compareTo);
             }
 
             internal static Int32 SortAlphabetically(ListViewItem x, ListViewItem y, Int32 column) {
