@@ -61,19 +61,17 @@ namespace XL.Tools
 
         private static void TerminateProgram(object unhandled, string source)
         {
-            Exception exception  = unhandled as Exception;
+            Exception exception = unhandled as Exception;
             string message = (exception != null) ? exception.Message :
                 unhandled.ToString();
             string caption = Application.ProductName + " - " + source;
             string text =
                 "An unexpected error occurred during program execution. " +
-                "The application will terminate.\n\n";
-            string text2 = text +
-                "[" + unhandled.GetType().FullName + "]  " + message +
-                "";
+                "The application will terminate.\n\n" +
+                "[" + unhandled.GetType().FullName + "]  " + message;
 
             MessageBox.Show(
-                text2, 
+                text, 
                 caption,
                 MessageBoxButtons.OK, 
                 MessageBoxIcon.Error
