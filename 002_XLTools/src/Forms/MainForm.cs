@@ -18,8 +18,8 @@ namespace XL.Tools.Forms
 
         #region Display Controls
 
-        private BufferedListView myListView2;
-        private BufferedListView myListView1;
+        private BufferedListView myDirectoryInfoListView;
+        private BufferedListView myAssemblyInfoListView;
        
         #endregion
 
@@ -59,10 +59,10 @@ namespace XL.Tools.Forms
         /// </summary>
         private void AddBufferedListViews()
         {
-            myListView1 = CreateBufferedListView();
-            myListView2 = CreateBufferedListView();
-            Controls.Add(myListView1);
-            Controls.Add(myListView2);
+            myAssemblyInfoListView = CreateBufferedListView();
+            myDirectoryInfoListView = CreateBufferedListView();
+            Controls.Add(myAssemblyInfoListView);
+            Controls.Add(myDirectoryInfoListView);
         }
 
         private void InitializeMenus()
@@ -117,40 +117,40 @@ namespace XL.Tools.Forms
 
         /// <summary>
         /// Each export script is given a Supervisor over the same list view as its matching info
-        /// script, so an export reads the list that view filled. The test script shares myListView1
-        /// with the assembly view.
+        /// script, so an export reads the list that view filled. The test script shares the assembly
+        /// view's list view.
         /// </summary>
         private void InitializeScripts()
         {
             // Prepare the information -> view component by injecting supervisor.
             myAssemblyInfoScript = new AssemblyInfoScript(
                 new AssemblyInfoView(
-                    new Supervisor(this, myListView1)
+                    new Supervisor(this, myAssemblyInfoListView)
                 )
             );
 
             myDirectoryInfoScript = new DirectoryInfoScript(
                 new DirectoryInfoView(
-                    new Supervisor(this, myListView2)
+                    new Supervisor(this, myDirectoryInfoListView)
                 )
             );
 
             myAssemblyInfoExportScript =
                 new AssemblyInfoExportScript(
                     new ExportView(
-                        new Supervisor(this, myListView1)
+                        new Supervisor(this, myAssemblyInfoListView)
                     )
                 );
 
             myDirectoryInfoExportScript =
                 new DirectoryInfoExportScript(
                     new ExportView(
-                        new Supervisor(this, myListView2)
+                        new Supervisor(this, myDirectoryInfoListView)
                     )
                 );
 
             myTestingScript = new TestScript(
-                new Supervisor(this, myListView1)
+                new Supervisor(this, myAssemblyInfoListView)
             );
         }
 
