@@ -124,13 +124,13 @@ namespace XL.Tools.Tests
         [Fact]
         public void DirectoryGroupKeys_FolderInitialMonthSizeBandAndExtension()
         {
-            Assert.Equal("/a/b", DirectoryInfoView.GroupSorter.GenerateGroupKey1("/a/b/c.txt"));
-            Assert.Equal("0-9", DirectoryInfoView.GroupSorter.GenerateGroupKey2("7up.txt"));
-            Assert.Equal("Q", DirectoryInfoView.GroupSorter.GenerateGroupKey2("quote.txt"));
-            Assert.Equal("2025-03", DirectoryInfoView.GroupSorter.GenerateGroupKey3("03/04/2025"));
+            Assert.Equal("/a/b", DirectoryInfoView.GroupSorter.GenerateFolderGroupKey("/a/b/c.txt"));
+            Assert.Equal("0-9", DirectoryInfoView.GroupSorter.GenerateInitialGroupKey("7up.txt"));
+            Assert.Equal("Q", DirectoryInfoView.GroupSorter.GenerateInitialGroupKey("quote.txt"));
+            Assert.Equal("2025-03", DirectoryInfoView.GroupSorter.GenerateMonthGroupKey("03/04/2025"));
             Assert.Equal(new[] { "100", "1,000", "100,000", "1,000,000" },
-                new[] { "", "1,234", "123,456", "1,234,567" }.Select(DirectoryInfoView.GroupSorter.GenerateGroupKey4));
-            Assert.Equal(".txt", DirectoryInfoView.GroupSorter.GenerateGroupKey5(".TXT"));
+                new[] { "", "1,234", "123,456", "1,234,567" }.Select(DirectoryInfoView.GroupSorter.GenerateSizeGroupKey));
+            Assert.Equal(".txt", DirectoryInfoView.GroupSorter.GenerateExtensionGroupKey(".TXT"));
         }
 
         [Fact]

@@ -25,31 +25,31 @@ namespace XL.Tools.Views {
         internal const String FILE_ATTRIBUTES  = "Attributes";
         internal const String FILE_PATH        = "Full Path";
 
-        private ISupervisorView myWorkMateView;
+        private ISupervisorView mySupervisor;
         private ItemSorter      myItemSorter;
         private GroupSorter     myGroupSorter;
 
         public DirectoryInfoView(ISupervisorView supervisor) {
-            this.myWorkMateView = supervisor;
-            this.myItemSorter   = new ItemSorter (this.myWorkMateView.ListView);
-            this.myGroupSorter  = new GroupSorter(this.myWorkMateView.ListView);
+            this.mySupervisor   = supervisor;
+            this.myItemSorter   = new ItemSorter (this.mySupervisor.ListView);
+            this.myGroupSorter  = new GroupSorter(this.mySupervisor.ListView);
 
-            W32.SystemImage.SetImageList(this.myWorkMateView.ListView);
+            W32.SystemImage.SetImageList(this.mySupervisor.ListView);
             // Column-click handling is tied to whether this view is current, so views sharing the
             // ListView do not sort each other's rows.
-            this.myWorkMateView.CurrentViewChanged += this.Process_CurrentViewChanged;
+            this.mySupervisor.CurrentViewChanged += this.Process_CurrentViewChanged;
         }
 
         public void InitializeView(String path) {
-            this.myWorkMateView.CurrentView                 = this;
-            this.myWorkMateView.Caption                     = Application.ProductName + " - " + path;
-            this.myWorkMateView.StatusLabel.Text            = String.Empty;
+            this.mySupervisor.CurrentView                   = this;
+            this.mySupervisor.Caption                       = Application.ProductName + " - " + path;
+            this.mySupervisor.StatusLabel.Text              = String.Empty;
 
-            this.myWorkMateView.ListView.BringToFront();
+            this.mySupervisor.ListView.BringToFront();
 
             // Clears the items and groups left by an earlier search before the sorters return to
             // their start state.
-            CreateListViewColumns(this.myWorkMateView.ListView);
+            CreateListViewColumns(this.mySupervisor.ListView);
             this.myItemSorter.Reset();
             this.myGroupSorter.Reset();
         }
@@ -60,7 +60,7 @@ namespace XL.Tools.Views {
         private const Int32 MAX_DISPLAY_ITEMS = 60;
         public void DisplayItem(FileInfo file) {
 
-            ListView view = this.myWorkMateView.ListView;
+            ListView view = this.mySupervisor.ListView;
             
             // Past the limit only the status label changes, which keeps a long search responsive.
             if (view.Items.Count < MAX_DISPLAY_ITEMS) {
@@ -69,16 +69,16 @@ namespace XL.Tools.Views {
                 view.Items.Add(newItem);
                 view.Refresh();
             }
-            this.myWorkMateView.StatusLabel.Text = file.FullName;
-            this.myWorkMateView.StatusStrip.Refresh();
+            this.mySupervisor.StatusLabel.Text = file.FullName;
+            this.mySupervisor.StatusStrip.Refresh();
         }
 
         public void ScriptCompleted(List<FileInfo> results) {
-            this.myWorkMateView.ScriptCompleted(this);
+            this.mySupervisor.ScriptCompleted(this);
             // "#,##0" prints 0 for an empty result.
-            this.myWorkMateView.StatusLabel.Text = "Total Files: " + results.Count.ToString("#,##0");
-            this.myWorkMateView.StatusStrip.Refresh();
-            ListView view = this.myWorkMateView.ListView;
+            this.mySupervisor.StatusLabel.Text = "Total Files: " + results.Count.ToString("#,##0");
+            this.mySupervisor.StatusStrip.Refresh();
+            ListView view = this.mySupervisor.ListView;
 
             view.SuspendLayout();
 
@@ -103,8 +103,8 @@ namespace XL.Tools.Views {
             view.ResumeLayout();
         }
         public void ScriptFailed(Exception error) {
-            this.myWorkMateView.ScriptFailed(this);
-            this.myWorkMateView.StatusLabel.Text = "An error occurred during script execution.";
+            this.mySupervisor.ScriptFailed(this);
+            this.mySupervisor.StatusLabel.Text = "An error occurred during script execution.";
 
             // When an inner exception is present, its type and message are shown instead of the
             // wrapper's.
@@ -120,28 +120,28 @@ namespace XL.Tools.Views {
 
             // Removing the handler first means it is never attached twice, however often the view
             // changes.
-            this.myWorkMateView.ListView.ColumnClick -= this.Process_ListViewColumnClick;
+            this.mySupervisor.ListView.ColumnClick -= this.Process_ListViewColumnClick;
 
-            if (this.myWorkMateView.CurrentView == this) {
-                this.myWorkMateView.ListView.ColumnClick += this.Process_ListViewColumnClick;
+            if (this.mySupervisor.CurrentView == this) {
+                this.mySupervisor.ListView.ColumnClick += this.Process_ListViewColumnClick;
             }
         }
 
         private void Process_ListViewColumnClick(Object sender, ColumnClickEventArgs e) {
-            this.myWorkMateView.ListView.BeginUpdate();
+            this.mySupervisor.ListView.BeginUpdate();
             // Selection and focus are cleared so that sorting does not leave the highlight on a
             // moved row.
-            this.myWorkMateView.ListView.SelectedItems.Clear();
-            this.myWorkMateView.ListView.SelectedIndices.Clear();
+            this.mySupervisor.ListView.SelectedItems.Clear();
+            this.mySupervisor.ListView.SelectedIndices.Clear();
 
-            if (this.myWorkMateView.ListView.FocusedItem != null) {
-                this.myWorkMateView.ListView.FocusedItem.Focused = false;
+            if (this.mySupervisor.ListView.FocusedItem != null) {
+                this.mySupervisor.ListView.FocusedItem.Focused = false;
             }
             // Groups are rebuilt before the items are sorted, so items are placed into their new
             // groups first.
             this.myGroupSorter.Sort(e.Column);
             this.myItemSorter.Sort(e.Column);
-            this.myWorkMateView.ListView.EndUpdate();
+            this.mySupervisor.ListView.EndUpdate();
         }
 
         /// <summary>
@@ -172,7 +172,7 @@ namespace XL.Tools.Views {
          /// </summary>
          internal static ListViewItem CreateListViewItem(FileInfo file, ListViewGroup group) {
 
-            var ITEMS_TO_CREATE =
+            var item =
                 new ListViewItem() {
                     Text         = file.Name,
                     SubItems = {
@@ -187,7 +187,7 @@ namespace XL.Tools.Views {
                     Group        = group
                 };
 
-            return ITEMS_TO_CREATE;
+            return item;
         }
 
         /// <summary>
@@ -248,12 +248,12 @@ namespace XL.Tools.Views {
 
                 // Attributes and any unmapped column group by their exact text.
                 switch (mySortColumn) {
-                    case FILE_PATH      : key = GenerateGroupKey1(item.SubItems[FILE_PATH      ].Text); break;
-                    case FILE_NAME      : key = GenerateGroupKey2(item.SubItems[FILE_NAME      ].Text); break;
-                    case FILE_MODIFIED  : key = GenerateGroupKey3(item.SubItems[FILE_MODIFIED  ].Text); break;
-                    case FILE_LENGTH    : key = GenerateGroupKey4(item.SubItems[FILE_LENGTH    ].Text); break;
-                    case FILE_EXTENSION : key = GenerateGroupKey5(item.SubItems[FILE_EXTENSION ].Text); break;
-                    default             : key = GenerateGroupKey6(item.SubItems[mySortColumn ].Text); break;
+                    case FILE_PATH      : key = GenerateFolderGroupKey(item.SubItems[FILE_PATH      ].Text); break;
+                    case FILE_NAME      : key = GenerateInitialGroupKey(item.SubItems[FILE_NAME      ].Text); break;
+                    case FILE_MODIFIED  : key = GenerateMonthGroupKey(item.SubItems[FILE_MODIFIED  ].Text); break;
+                    case FILE_LENGTH    : key = GenerateSizeGroupKey(item.SubItems[FILE_LENGTH    ].Text); break;
+                    case FILE_EXTENSION : key = GenerateExtensionGroupKey(item.SubItems[FILE_EXTENSION ].Text); break;
+                    default             : key = GenerateTextGroupKey(item.SubItems[mySortColumn ].Text); break;
                 }
 
                 if (myGroupTable.ContainsKey(key)) {
@@ -336,9 +336,9 @@ namespace XL.Tools.Views {
             }
 
             // "C:\Some\Folder\Name\FileName.ext" -> "C:\Some\Folder\Name", cut at this platform's separator
-            internal static String GenerateGroupKey1(String text) => text.Substring(0, text.LastIndexOf(Path.DirectorySeparatorChar));
+            internal static String GenerateFolderGroupKey(String text) => text.Substring(0, text.LastIndexOf(Path.DirectorySeparatorChar));
             // "Alpha.Epsilon.exe" -> "0" || "1" || ... || "9" || Uppercase Alpha
-            internal static String GenerateGroupKey2(String text) {
+            internal static String GenerateInitialGroupKey(String text) {
 
                 // An empty name would throw here; every digit shares the group "0-9".
                 String token = text.Substring(0, 1).ToUpperInvariant();
@@ -350,9 +350,9 @@ namespace XL.Tools.Views {
                 return token;
             }
             // "MM/DD/YYYY" -> YYYY + "-" + MM
-            internal static String GenerateGroupKey3(String text) => text.Substring(6, 4) + "-" + text.Substring(0, 2);
+            internal static String GenerateMonthGroupKey(String text) => text.Substring(6, 4) + "-" + text.Substring(0, 2);
             // same key for 3 digit widths and so one + comma separator
-            internal static String GenerateGroupKey4(String text) {
+            internal static String GenerateSizeGroupKey(String text) {
                 switch (text.Length) {
                     case 0  : case 1  : case 2  : case 3  : return "100"          ;
                     case 4  : case 5  :           return "1,000"        ;
@@ -365,8 +365,8 @@ namespace XL.Tools.Views {
 
                 }
             }
-            internal static String GenerateGroupKey5(String text) => text.ToLowerInvariant();
-            internal static String GenerateGroupKey6(String text) => text;
+            internal static String GenerateExtensionGroupKey(String text) => text.ToLowerInvariant();
+            internal static String GenerateTextGroupKey(String text) => text;
         }
 
         /// <summary>
@@ -408,7 +408,7 @@ namespace XL.Tools.Views {
                 }
                      // The sorter is attached only for this one sort and then removed, so items
                      // added later keep their order.
-                     this.myListView.ListViewItemSorter = (IComparer)this;
+                     this.myListView.ListViewItemSorter = this;
                      this.myListView.Sort();
                      this.myListView.ListViewItemSorter = null;
             }
