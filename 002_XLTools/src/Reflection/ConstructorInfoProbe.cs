@@ -14,14 +14,14 @@ namespace XL.Tools.Reflection {
         private String   myReturnTypeName;
         private String   myScope;
         private String   myVisibility;
-        private Boolean? myIsSpecalName;
+        private Boolean? myIsSpecialName;
 
         public ConstructorInfoProbe(ConstructorInfo member) : base(member) {
             this.myName            = GetMemberName(member);
             this.myReturnTypeName  = "Void";
             this.myScope           = member.IsStatic ? "Static" : "Instance";
             this.myVisibility      = GetMemberVisibility(member);
-            this.myIsSpecalName    = member.IsSpecialName;
+            this.myIsSpecialName   = member.IsSpecialName;
         }
 
         private String GetMemberName(ConstructorInfo member) {
@@ -99,7 +99,7 @@ namespace XL.Tools.Reflection {
         }
 
         public override Boolean? IsSpecialName {
-            get { return myIsSpecalName; }
+            get { return myIsSpecialName; }
         }
     }
 }

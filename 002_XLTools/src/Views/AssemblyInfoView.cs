@@ -23,7 +23,7 @@ namespace XL.Tools.Views
 		internal const string FIELD_MEMBER_NAME = "Member Name";
 		internal const string FIELD_RETURN_TYPE = "Return Type";
 		internal const string FIELD_MEMBER_TYPE = "Member Type";
-		internal const string FIELD_INSTANCE = "Scope";
+		internal const string FIELD_SCOPE = "Scope";
 		internal const string FIELD_VISIBILITY = "Visibility";
 		internal const string FIELD_CLASS_NAME = "Class Name";
 		internal const string FIELD_NAMESPACE = "Namespace";
@@ -186,7 +186,7 @@ namespace XL.Tools.Views
 			listview.Columns.Add(FIELD_MEMBER_NAME, FIELD_MEMBER_NAME, 330);
 			listview.Columns.Add(FIELD_RETURN_TYPE, FIELD_RETURN_TYPE, 110);
 			listview.Columns.Add(FIELD_MEMBER_TYPE, FIELD_MEMBER_TYPE, 80);
-			listview.Columns.Add(FIELD_INSTANCE, FIELD_INSTANCE, 70);
+			listview.Columns.Add(FIELD_SCOPE, FIELD_SCOPE, 70);
 			listview.Columns.Add(FIELD_VISIBILITY, FIELD_VISIBILITY, 80);
 			listview.Columns.Add(FIELD_CLASS_NAME, FIELD_CLASS_NAME, 150);
 			listview.Columns.Add(FIELD_NAMESPACE, FIELD_NAMESPACE, 150);
@@ -227,7 +227,7 @@ namespace XL.Tools.Views
 			private const int COLUMN_MEMBER_NAME = 0;
 			private const int COLUMN_RETURN_TYPE = 1;
 			private const int COLUMN_MEMBER_TYPE = 2;
-			private const int COLUMN_INSTANCE = 3;
+			private const int COLUMN_SCOPE = 3;
 			private const int COLUMN_VISIBILITY = 4;
 			private const int COLUMN_CLASS_NAME = 5;
 			private const int COLUMN_NAMESPACE = 6;
@@ -290,9 +290,9 @@ namespace XL.Tools.Views
 						mySortOrder = SortOrder.Ascending;
 					}
 				}
-				else if (newIndex == COLUMN_INSTANCE)
+				else if (newIndex == COLUMN_SCOPE)
 				{
-					if (oldIndex == COLUMN_INSTANCE)
+					if (oldIndex == COLUMN_SCOPE)
 					{
 						mySortOrder = (mySortOrder == SortOrder.Ascending) ? SortOrder.Descending : SortOrder.Ascending;
 					}
@@ -336,7 +336,7 @@ namespace XL.Tools.Views
 				// not by their own text; rows still end up grouped by the group sorter.
 				if (myColumnIndex == COLUMN_MEMBER_NAME)
 				{
-					result = SortAlphabetically(firstItem, secondItem, COLUMN_INSTANCE);
+					result = SortAlphabetically(firstItem, secondItem, COLUMN_SCOPE);
 					if (result == 0)
 					{
 						result = SortAlphabetically(firstItem, secondItem, COLUMN_MEMBER_TYPE);
@@ -344,7 +344,7 @@ namespace XL.Tools.Views
 				}
 				else if (myColumnIndex == COLUMN_CLASS_NAME)
 				{
-					result = SortAlphabetically(firstItem, secondItem, COLUMN_INSTANCE);
+					result = SortAlphabetically(firstItem, secondItem, COLUMN_SCOPE);
 					if (result == 0)
 					{
 						result = SortAlphabetically(firstItem, secondItem, COLUMN_MEMBER_TYPE);
@@ -352,7 +352,7 @@ namespace XL.Tools.Views
 				}
 				else if (myColumnIndex == COLUMN_NAMESPACE)
 				{
-					result = SortAlphabetically(firstItem, secondItem, COLUMN_INSTANCE);
+					result = SortAlphabetically(firstItem, secondItem, COLUMN_SCOPE);
 					if (result == 0)
 					{
 						result = SortAlphabetically(firstItem, secondItem, COLUMN_MEMBER_TYPE);
@@ -363,12 +363,12 @@ namespace XL.Tools.Views
 					result = SortAlphabetically(firstItem, secondItem, COLUMN_MEMBER_TYPE);
 					if (result == 0)
 					{
-						result = SortAlphabetically(firstItem, secondItem, COLUMN_INSTANCE);
+						result = SortAlphabetically(firstItem, secondItem, COLUMN_SCOPE);
 					}
 				}
-				else if (myColumnIndex == COLUMN_INSTANCE)
+				else if (myColumnIndex == COLUMN_SCOPE)
 				{
-					result = SortAlphabetically(firstItem, secondItem, COLUMN_INSTANCE);
+					result = SortAlphabetically(firstItem, secondItem, COLUMN_SCOPE);
 					if (result == 0)
 					{
 						result = SortAlphabetically(firstItem, secondItem, COLUMN_MEMBER_TYPE);
@@ -379,7 +379,7 @@ namespace XL.Tools.Views
 					result = SortAlphabetically(firstItem, secondItem, COLUMN_VISIBILITY);
 					if (result == 0)
 					{
-						result = SortAlphabetically(firstItem, secondItem, COLUMN_INSTANCE);
+						result = SortAlphabetically(firstItem, secondItem, COLUMN_SCOPE);
 					}
 					if (result == 0)
 					{
