@@ -346,7 +346,7 @@ namespace XL.Tools.Reflection
         {
             // Nested types are kept only when the NestedType bit is set. The MemberTypes.All
             // default includes that bit.
-            if ((((int)MemberTypes.NestedType) & ((int)flags)) == ((int)MemberTypes.NestedType))
+            if ((flags & MemberTypes.NestedType) == MemberTypes.NestedType)
             {
                 return types;
             }

@@ -49,11 +49,6 @@ namespace XL.Tools.Reflection
                 case MemberTypes.Event:
                     attribs = new EventInfoProbe((EventInfo)member);
                     break;
-
-                // This combined value matches no single member kind, so the case does nothing and
-                // the switch simply falls through.
-                case MemberTypes.Constructor | MemberTypes.Event:
-                    break;
             }
 
             // The values are copied once here, so the overriding properties below return fixed
