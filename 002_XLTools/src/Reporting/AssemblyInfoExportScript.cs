@@ -33,13 +33,11 @@ namespace XL.Tools.Reporting {
 
         protected override void Process_ProgressChanged(object sender, ProgressChangedEventArgs e) {
             myView.DisplayItem((string)e.UserState);
-            return;
         }
 
         protected override void Process_WorkCompleted(object sender, RunWorkerCompletedEventArgs e) {
             if (e.Error != null) { myView.ScriptFailed(e.Error); } 
             else { myView.ScriptCompleted("Export complete.") ; } 
-            return;
         }
 
         /// <summary>
@@ -101,8 +99,7 @@ namespace XL.Tools.Reporting {
         }
 
         internal static string GetFileNameWithoutExtension(string path) { 
-            var fileName = System.IO.Path.GetFileNameWithoutExtension(path);
-            return fileName; 
+            return System.IO.Path.GetFileNameWithoutExtension(path);
         }
 
         internal static object[,] CreateHeaderBlock() {
@@ -123,16 +120,16 @@ namespace XL.Tools.Reporting {
         /// empty list gives a block with zero rows.
         /// </summary>
         internal static object[,] CreateDataBlockWithGrouping(List<MemberInfoProbe> results) {
-            List<MemberInfoProbe> c = new List<MemberInfoProbe>();
+            List<MemberInfoProbe> groupedResults = new List<MemberInfoProbe>();
             string classname = results.Count > 0 ? results[0].ClassName : null;
             foreach (MemberInfoProbe probe in results) {
                 if (classname != probe.ClassName) {
-                    c.Add(null);
+                    groupedResults.Add(null);
                     classname = probe.ClassName;
                 }
-                c.Add(probe);
+                groupedResults.Add(probe);
             }
-            return CreateDataBlock(c);
+            return CreateDataBlock(groupedResults);
         }
 
         internal static object[,] CreateDataBlock(List<MemberInfoProbe> results) {
@@ -158,13 +155,12 @@ namespace XL.Tools.Reporting {
         /// result is "A2:G6".
         /// </summary>
         internal static string ComputeExcelAddress(string columnLetter, int rowNumber, object[,] block) {
-            var b = ConvertColumnLetterToNumber(columnLetter) + block.GetLength(1) - 1;
-            var e = ConvertColumnNumberToLetter(b);
-            var beginingCell = columnLetter + rowNumber.ToString();
+            var endingColumn = ConvertColumnLetterToNumber(columnLetter) + block.GetLength(1) - 1;
+            var endingColumnLetter = ConvertColumnNumberToLetter(endingColumn);
+            var beginningCell = columnLetter + rowNumber.ToString();
             var endingRow = rowNumber + block.GetLength(0) - 1;
-            var endingCell = e + endingRow.ToString();
-            var address = beginingCell + ":" + endingCell;
-            return address;
+            var endingCell = endingColumnLetter + endingRow.ToString();
+            return beginningCell + ":" + endingCell;
         }
 
         /// <summary>
@@ -191,11 +187,11 @@ namespace XL.Tools.Reporting {
 
         internal static void FormatWorksheet(Worksheet worksheet) {
             ///-------------------------------------------------
-            var r = worksheet.Range["A1:G1"];            //header row range
-            r.Font.Bold = true;                             //make the font bold
-            var i = r.Interior;
-            i.ColorIndex = 37;                              //set the interior color
-            i.Pattern = XlPattern.xlPatternSolid;
+            var headerRange = worksheet.Range["A1:G1"];
+            headerRange.Font.Bold = true;                   //make the font bold
+            var interior = headerRange.Interior;
+            interior.ColorIndex = 37;                       //set the interior color
+            interior.Pattern = XlPattern.xlPatternSolid;
             ///-------------------------------------------------
             worksheet.Range["A:A"].ColumnWidth = 60;
             worksheet.Range["B:B"].ColumnWidth = 20;

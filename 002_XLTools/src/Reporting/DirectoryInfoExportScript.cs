@@ -87,7 +87,7 @@ namespace XL.Tools.Reporting
 				//
 				
 				var workbook = excel.Workbooks.Add();
-				var worksheet = (Worksheet)workbook.Worksheets[1];
+				var worksheet = workbook.Worksheets[1];
 				
 				//
 				// Report some feedback.
@@ -329,7 +329,7 @@ namespace XL.Tools.Reporting
 			// Move selection to A2 and freeze the title block panes.
 			
 			worksheet.Range["A2"].Select();
-			((ComObject)worksheet).Application.ActiveWindow.FreezePanes = true;
+			worksheet.Application.ActiveWindow.FreezePanes = true;
 			
 			// Select its A1 ... (don't want no stinkin' highlighting)
 			
@@ -337,7 +337,7 @@ namespace XL.Tools.Reporting
 			
 			// Hide the gridlines on screen; they are still printed.
 			
-			var application = ((ComObject)worksheet).Application;
+			var application = worksheet.Application;
 			
 			application.ActiveWindow.DisplayGridlines = false;
 			
