@@ -18,11 +18,9 @@ namespace XL.Tools.W32
 		/// </summary>
 		public static int GetIconIndex(string path)
 		{
-			// The value 128 is passed as the file attributes argument below; it is not used as a
-			// buffer size.
-			const int BUFFER_SIZE	= 128;
+			const int FILE_ATTRIBUTE_NORMAL	= 128;
 
-			uint fileAttributes				= BUFFER_SIZE;
+			uint fileAttributes		= FILE_ATTRIBUTE_NORMAL;
 			string pathname			= path;
 			uint shellAttributes	= (uint)Marshal.SizeOf(typeof(SHFILEINFO));
 			SHFILEINFO fileinfo		= new SHFILEINFO();
@@ -44,9 +42,9 @@ namespace XL.Tools.W32
 		/// </summary>
 		public static int GetIconIndexFileExtension(string extension)
 		{
-			const int BUFFER_SIZE	= 128;
+			const int FILE_ATTRIBUTE_NORMAL	= 128;
 
-			uint fileAttributes				= BUFFER_SIZE;
+			uint fileAttributes		= FILE_ATTRIBUTE_NORMAL;
 			string pathname			= extension;
 			uint shellAttributes	= (uint)Marshal.SizeOf(typeof(SHFILEINFO));
 			SHFILEINFO fileinfo		= new SHFILEINFO();
@@ -104,9 +102,9 @@ namespace XL.Tools.W32
 		/// </summary>
 		public static IntPtr GetSystemImageList()
 		{
-			const int BUFFER_SIZE	= 128;
+			const int FILE_ATTRIBUTE_NORMAL	= 128;
 			string pathname			= "*.exe";  // just need an extension
-			uint fileAttributes				= BUFFER_SIZE;
+			uint fileAttributes		= FILE_ATTRIBUTE_NORMAL;
 			uint shellAttributes	= (uint)Marshal.SizeOf(typeof(SHFILEINFO));
 			SHFILEINFO fileinfo		= new SHFILEINFO();
 			SHGFI flags				= (SHGFI.SHGFI_SMALLICON |
