@@ -40,9 +40,9 @@ Public Class Borders
     Default Public Overloads ReadOnly Property Item(ByVal index As XlBordersIndex) As Border
         Get
             Dim tmp As Object = mBorders.Item(index)
-            Dim coll As Border = New Border(Me, CType(tmp, Global.Excel.Border))
-            SafeReferences.Add(coll)
-            Return coll
+            Dim newBorder As Border = New Border(Me, CType(tmp, Global.Excel.Border))
+            SafeReferences.Add(newBorder)
+            Return newBorder
         End Get
     End Property
 

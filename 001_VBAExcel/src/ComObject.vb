@@ -81,7 +81,7 @@ Public MustInherit Class ComObject
             ' Children go first, so for example a Border's RCW is released before the RCW of the
             ' Borders that produced it.
             Me.DisposeOfSafeReferences(SafeReferences)
-            Dim refCount As Integer = Me.DisposeOfUnsafeReference(UnsafeObject)
+            Me.DisposeOfUnsafeReference(UnsafeObject)
         End If
     End Sub
 

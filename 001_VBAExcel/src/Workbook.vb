@@ -21,7 +21,7 @@ Public Class Workbook
     Public Sub Close()
         ' Changes are discarded, then the wrapper is disposed, so it must not be used afterwards.
         myWorkbook.Close(SaveChanges:=False)
-        CType(Me, IDisposable).Dispose()
+        Dispose(True)
     End Sub
 
     ''' <summary>

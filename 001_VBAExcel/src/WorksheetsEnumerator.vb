@@ -23,7 +23,7 @@ Public Class WorksheetsEnumerator
     ReadOnly Property Current() As Worksheet Implements IEnumerator(Of Worksheet).Current
         Get
             ' Index comes from the base enumerator and is passed unchanged to Excel's Item.
-            Dim RCW As Global.Excel.Worksheet = CType(mySheets.Item((Index)), Global.Excel.Worksheet)
+            Dim RCW As Global.Excel.Worksheet = CType(mySheets.Item(Index), Global.Excel.Worksheet)
             Dim newWorksheet As New Worksheet(Parent, RCW)
             Parent.SafeReferences.Add(newWorksheet)
             Return newWorksheet
