@@ -547,7 +547,7 @@ namespace XL.Tools.Forms
           {
             RadioButton button = (RadioButton)sender;
             // Mono's RadioButton toggles itself on a click even with AutoCheck off.
-            if (Type.GetType("Mono.Runtime") == null) { button.Checked = button.Checked == false ? true : false; }
+            if (Type.GetType("Mono.Runtime") == null) { button.Checked = !button.Checked; }
           }
 
         /// <summary>

@@ -1158,8 +1158,6 @@ namespace XL.Tools.Forms
 
             Queue<CheckBox> checkBoxes = new Queue<CheckBox>();
             Queue<TextBox> textBoxes = new Queue<TextBox>();
-            checkBoxes.Clear();
-            textBoxes.Clear();
             foreach (Control control in myDirectoryNameGroupBox.Controls)
             {
                 if (control is CheckBox && checkBoxes.Count < data.DirectoryNameFilters.Count)
