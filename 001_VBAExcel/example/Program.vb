@@ -1,28 +1,28 @@
 Imports VBA.Excel
 
 ''' <summary>
-''' Goes once through VBA.Excel's jobs: workbooks, sheets, values, formatting, page setup and window.
+''' Goes once through VBA.Excel's calls: workbooks, sheets, values, formatting, page setup and window.
 ''' </summary>
 Module Program
     Sub Main()
         Dim data As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "people.tsv")
         Dim excel As New Application()
         excel.DisplayAlerts = False
-        Console.WriteLine("L1 visible={0} alerts={1} 1.5in={2}pt", excel.Visible, excel.DisplayAlerts, excel.InchesToPoints(1.5))
+        Console.WriteLine("visible={0} alerts={1} 1.5in={2}pt", excel.Visible, excel.DisplayAlerts, excel.InchesToPoints(1.5))
 
-        ' L2: workbooks made, opened, found and listed; Count is read again on every MoveNext.
+        ' Workbooks made, opened, found and listed; Count is read again on every MoveNext.
         Dim book As Workbook = excel.Workbooks.Add()
         Dim people As Workbook = excel.Workbooks.Open(data)
         For Each listed As Workbook In excel.Workbooks
-            Console.WriteLine("L2 workbook {0} (Book2 is added while Book1 is listed)", listed.Name)
+            Console.WriteLine("workbook {0} (Book2 is added while Book1 is listed)", listed.Name)
             If listed.Name = "Book1" Then excel.Workbooks.Add()
         Next
-        Console.WriteLine("L2 count={0} first={1} byName={2}", excel.Workbooks.Count, excel.Workbooks(1).Name, excel.Workbooks("people.tsv").Name)
+        Console.WriteLine("count={0} first={1} byName={2}", excel.Workbooks.Count, excel.Workbooks(1).Name, excel.Workbooks("people.tsv").Name)
 
-        ' L3: sheets listed with their 1-based Index, found, selected, renamed and hidden.
+        ' Sheets listed with their 1-based Index, found, selected, renamed and hidden.
         Dim sheets As Worksheets = book.Worksheets
         For Each listed As Worksheet In sheets
-            Console.WriteLine("L3 sheet {0} {1}", listed.Index, listed.Name)
+            Console.WriteLine("sheet {0} {1}", listed.Index, listed.Name)
         Next
         Dim sheet As Worksheet = sheets("sheet2")
         sheet.Select()
@@ -30,25 +30,25 @@ Module Program
         Try
             sheet.Name = "Bad/Name"
         Catch ex As Exception
-            Console.WriteLine("L3 refused: {0}", ex.Message)
+            Console.WriteLine("refused: {0}", ex.Message)
         End Try
         sheets(3).Visible = XlSheetVisibility.xlSheetHidden
-        Console.WriteLine("L3 {0} is sheet {1}; sheet 3 visible={2}", sheets(2).Name, sheet.Index, sheets(3).Visible)
+        Console.WriteLine("{0} is sheet {1}; sheet 3 visible={2}", sheets(2).Name, sheet.Index, sheets(3).Visible)
 
-        ' L4: values, a formula and addresses.
+        ' Values, a formula and addresses.
         sheet.Range("A1").Value = "Name"
         sheet.Range("B1").Value = "Visits"
         sheet.Range("A2", "B3").Value = New Object(,) {{"Ann", 3}, {"Bob", 4}}
         sheet.Range("B4").FormulaR1C1 = "=SUM(R[-2]C:R[-1]C)"
         sheet.Range("C1").Value = New DateTime(2024, 1, 31)
         Dim block As Range = sheet.Range("A2:B3")
-        Console.WriteLine("L4 {0} holds {1} and {2}; {3} relative B2 is {4}", block.Address, block.Value(1, 1), block.Value(2, 2), block.Address, block("B2").Value)
-        Console.WriteLine("L4 B4 {0} HasFormula={1}; C1 Value2={2}; rows {3}; columns {4}; used {5}",
+        Console.WriteLine("{0} holds {1} and {2}; {3} relative B2 is {4}", block.Address, block.Value(1, 1), block.Value(2, 2), block.Address, block("B2").Value)
+        Console.WriteLine("B4 {0} HasFormula={1}; C1 Value2={2}; rows {3}; columns {4}; used {5}",
             sheet.Range("B4").FormulaR1C1, sheet.Range("B4").HasFormula, sheet.Range("C1").Value2,
             block.EntireRow.Address, block.EntireColumn.Address, sheet.UsedRange.Address)
         sheet.Cells("A2").Select()
 
-        ' L5: formatting; Borders is made once for a range.
+        ' Formatting; Borders is made once for a range.
         Dim header As Range = sheet.Range("A1:B1")
         header.Font.Bold = True
         header.Font.Italic = True
@@ -60,14 +60,14 @@ Module Program
         sheet.Range("B:B").HorizontalAlignment = XlHAlign.xlHAlignRight
         sheet.Range("C:C").ColumnWidth = 12
         sheet.Range("A:A").AutoFit()
-        Console.WriteLine("L5 font={0} color={1} bottom={2} weight={3} sameBorders={4}",
+        Console.WriteLine("font={0} color={1} bottom={2} weight={3} sameBorders={4}",
             header.Font.FontStyle, header.Interior.ColorIndex, header.Borders(XlBordersIndex.xlEdgeBottom).LineStyle,
             header.Borders.Weight, header.Borders Is header.Borders)
-        Console.WriteLine("L5 B format={0} align={1}; widths A={2} C={3} A:C={4}", sheet.Range("B:B").NumberFormat,
+        Console.WriteLine("B format={0} align={1}; widths A={2} C={3} A:C={4}", sheet.Range("B:B").NumberFormat,
             sheet.Range("B:B").HorizontalAlignment, sheet.Range("A:A").ColumnWidth, sheet.Range("C:C").ColumnWidth,
             If(IsDBNull(sheet.Range("A:C").ColumnWidth), "mixed", "same"))
 
-        ' L6: page setup and window.
+        ' Page setup and window.
         Dim page As PageSetup = sheet.PageSetup
         page.Orientation = XlPageOrientation.xlLandscape
         page.LeftMargin = excel.InchesToPoints(0.5)
@@ -77,37 +77,37 @@ Module Program
         page.Zoom = False
         page.FitToPagesWide = 1
         page.FitToPagesTall = False
-        Console.WriteLine("L6 page {0} left={1} header={2} area={3} titles={4} zoom={5} wide={6}", page.Orientation,
+        Console.WriteLine("page {0} left={1} header={2} area={3} titles={4} zoom={5} wide={6}", page.Orientation,
             page.LeftMargin, page.CenterHeader, page.PrintArea, page.PrintTitleRows, page.Zoom, page.FitToPagesWide)
         Dim window As Window = excel.ActiveWindow
         window.Zoom = 120
         window.FreezePanes = True
         window.DisplayGridlines = False
         window.Caption = "Example"
-        Console.WriteLine("L6 window {0} zoom={1} frozen={2} gridlines={3}", window.Caption, window.Zoom, window.FreezePanes, window.DisplayGridlines)
+        Console.WriteLine("window {0} zoom={1} frozen={2} gridlines={3}", window.Caption, window.Zoom, window.FreezePanes, window.DisplayGridlines)
 
-        ' L2: a workbook saved and closed; its wrapper is disposed.
+        ' A workbook saved and closed; its wrapper is disposed.
         people.Worksheets(1).Range("C3").Value = 5
         people.Close(True)
-        Console.WriteLine("L2 saved: {0}", IO.File.ReadAllLines(data)(2))
+        Console.WriteLine("saved: {0}", IO.File.ReadAllLines(data)(2))
         Try
             people.Worksheets.Count.ToString()
         Catch ex As ObjectDisposedException
-            Console.WriteLine("L2 closed workbook is disposed: {0}", ex.GetType().Name)
+            Console.WriteLine("closed workbook is disposed: {0}", ex.GetType().Name)
         End Try
 
-        ' L1: shown, then quit; every wrapper handed out is released.
+        ' Shown, then quit; every wrapper handed out is released.
         excel.Visible = True
         excel.Quit()
         Try
             sheet.Range("A1").Value = "late"
         Catch ex As ObjectDisposedException
-            Console.WriteLine("L1 quit: the sheet was released with the application")
+            Console.WriteLine("quit: the sheet was released with the application")
         End Try
         Try
             excel.Quit()
         Catch ex As ObjectDisposedException
-            Console.WriteLine("L1 a second Quit: {0}", ex.GetType().Name)
+            Console.WriteLine("a second Quit: {0}", ex.GetType().Name)
         End Try
     End Sub
 End Module
