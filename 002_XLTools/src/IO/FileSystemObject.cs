@@ -41,8 +41,7 @@ namespace XL.Tools.IO {
                 }
 
                 for (int i = 0; i < files.Length; i++) {
-                    var file = files[i];
-                    yield return file;
+                    yield return files[i];
                 }
             }
         }
